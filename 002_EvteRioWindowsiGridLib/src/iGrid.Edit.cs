@@ -66,6 +66,7 @@ namespace EvteRio.Windows.iGridLib
                dropDown.Items.Add(item.Text);
                if (list.AutoWidth) width = Math.Max(width, TextRenderer.MeasureText(item.Text, dropDown.Font).Width + SystemInformation.VerticalScrollBarWidth + 6);
             }
+            dropDown.SelectedIndex = list.IndexOf(cell.Value);
             int height = Math.Min(list.Items.Count, list.MaxVisibleRowCount) * dropDown.ItemHeight + 4;
             int top = bounds.Bottom + height <= ClientSize.Height ? bounds.Bottom : bounds.Top - height;
             dropDown.Bounds = new Rectangle(Mirrored ? bounds.Right - width : bounds.X, top, width, height);

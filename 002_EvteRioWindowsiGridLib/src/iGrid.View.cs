@@ -173,7 +173,7 @@ namespace EvteRio.Windows.iGridLib
             }
             if (!parts.CheckBox.IsEmpty) ControlPaint.DrawCheckBox(g, ToClient(parts.CheckBox), IsChecked(cell.Value) ? ButtonState.Checked | ButtonState.Flat : ButtonState.Flat);
             if (!parts.ComboButton.IsEmpty) ControlPaint.DrawComboButton(g, ToClient(parts.ComboButton), ButtonState.Normal);
-            if (!parts.Text.IsEmpty) TextRenderer.DrawText(g, cell.Text, cell.Font ?? Font, ToClient(parts.Text), fore, flags);
+            if (!parts.Text.IsEmpty) TextRenderer.DrawText(g, cell.Text, cell.Font ?? Font, Rectangle.Inflate(ToClient(parts.Text), -2, 0), fore, flags);
             using (var pen = new Pen(box.LastRow ? GridLines.HorizontalLastRow.Color : GridLines.Horizontal.Color))
                g.DrawLine(pen, bounds.Left, bounds.Bottom - 1, bounds.Right - 1, bounds.Bottom - 1);
             using (var pen = new Pen(box.LastCol ? GridLines.VerticalLastCol.Color : GridLines.Vertical.Color))

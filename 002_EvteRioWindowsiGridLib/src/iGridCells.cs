@@ -37,15 +37,9 @@ namespace EvteRio.Windows.iGridLib
       {
          get
          {
-            string text = Convert.ToString(value);
             var list = DropDownList;
-            if (list != null)
-            {
-               foreach (var item in list.Items)
-               {
-                  if (Equals(item.Value, value)) { text = item.Text; break; }
-               }
-            }
+            int index = list?.IndexOf(value) ?? -1;
+            string text = index >= 0 ? list.Items[index].Text : Convert.ToString(value);
             return row.grid.GetDynamicText(this, text);
          }
       }
@@ -110,6 +104,16 @@ namespace EvteRio.Windows.iGridLib
       /// <summary>When set, the open list is as wide as its widest item, and never narrower than the cell.</summary>
       public bool AutoWidth { get; set; }
       public int MaxVisibleRowCount { get; set; } = 8;
+
+      /// <summary>The index of the first item whose Value equals value, or -1.</summary>
+      internal int IndexOf(object value)
+      {
+         for (int i = 0; i < Items.Count; i++)
+         {
+            if (Equals(Items[i].Value, value)) return i;
+         }
+         return -1;
+      }
 
       public class iGDropDownListItemCollection : Collection<iGDropDownListItem>
       {
