@@ -39,6 +39,9 @@ Public Class GridControlModelTests
         Assert.Equal({"first", Nothing, "second"}, {oGrid.CellValueAsString(1, 1), oGrid.CellValueAsString(2, 1), oGrid.CellValueAsString(3, 1)})
         Assert.Equal(1, oGrid.RowLevel(2))
         Assert.Equal(22, oGrid.RowHeight(2))
+        ' A group row is one band: a click over the second column reaches its first cell.
+        Click(InnerGrid(CType(oGrid, GridControl)), 100, 55)
+        Assert.Equal({2, 1}, {oGrid.CurRow, oGrid.CurCol})
         oGrid.RowCount = 1
         Assert.Equal(1, oGrid.RowCount)
     End Sub
@@ -100,7 +103,7 @@ Public Class GridControlModelTests
         oGrid.ColDefaultCellCheckBox(2) = True
         oGrid.AddRow()
         Assert.True(oGrid.CellCheckBox(1, 2))
-        Assert.False(oGrid.CellCheckState(1, 2))
+        Assert.Equal("False", oGrid.CellValueAsString(1, 2))
         oGrid.CellCtrlKey(1, 1) = "fruit"
         oGrid.CellValueAsString(1, 1) = "x"
         oGrid.CellCheckBox(1, 1) = True
