@@ -31,21 +31,17 @@ namespace EvteRio.Windows.iGridLib
       private void BeginEdit(string text)
       {
          var cell = curCell;
-         if (editCell != null || cell == null || cell.Type != iGCellType.Text || cell.DropDownList != null) return;
-         foreach (var box in ShownCells())
-         {
-            if (box.Cell != cell) continue;
-            editCell = cell;
-            var bounds = ToClient(GetParts(box).Text);
-            textBox.Font = cell.Font ?? Font;
-            textBox.RightToLeft = RightToLeft;
-            textBox.Bounds = new Rectangle(bounds.X + 1, bounds.Y + (bounds.Height - textBox.Height) / 2, bounds.Width - 2, textBox.Height);
-            textBox.Text = text;
-            textBox.SelectionStart = text.Length;
-            textBox.Visible = true;
-            textBox.Focus();
-            return;
-         }
+         var box = ShownBox(cell);
+         if (editCell != null || box == null || cell.Type != iGCellType.Text || cell.DropDownList != null) return;
+         editCell = cell;
+         var bounds = ToClient(GetParts(box.Value).Text);
+         textBox.Font = cell.Font ?? Font;
+         textBox.RightToLeft = RightToLeft;
+         textBox.Bounds = new Rectangle(bounds.X + 1, bounds.Y + (bounds.Height - textBox.Height) / 2, bounds.Width - 2, textBox.Height);
+         textBox.Text = text;
+         textBox.SelectionStart = text.Length;
+         textBox.Visible = true;
+         textBox.Focus();
       }
 
       /// <summary>Opens the current cell's drop-down list under it, or above it where there is no room below.</summary>
@@ -53,27 +49,23 @@ namespace EvteRio.Windows.iGridLib
       {
          var cell = curCell;
          var list = cell?.DropDownList;
-         if (editCell != null || list == null) return;
-         foreach (var box in ShownCells())
+         var box = ShownBox(cell);
+         if (editCell != null || list == null || box == null) return;
+         editCell = cell;
+         var bounds = ToClient(box.Value.Bounds);
+         int width = bounds.Width;
+         dropDown.Items.Clear();
+         foreach (var item in list.Items)
          {
-            if (box.Cell != cell) continue;
-            editCell = cell;
-            var bounds = ToClient(box.Bounds);
-            int width = bounds.Width;
-            dropDown.Items.Clear();
-            foreach (var item in list.Items)
-            {
-               dropDown.Items.Add(item.Text);
-               if (list.AutoWidth) width = Math.Max(width, TextRenderer.MeasureText(item.Text, dropDown.Font).Width + SystemInformation.VerticalScrollBarWidth + 6);
-            }
-            dropDown.SelectedIndex = list.IndexOf(cell.Value);
-            int height = Math.Min(list.Items.Count, list.MaxVisibleRowCount) * dropDown.ItemHeight + 4;
-            int top = bounds.Bottom + height <= ClientSize.Height ? bounds.Bottom : bounds.Top - height;
-            dropDown.Bounds = new Rectangle(Mirrored ? bounds.Right - width : bounds.X, top, width, height);
-            dropDown.Visible = true;
-            dropDown.Focus();
-            return;
+            dropDown.Items.Add(item.Text);
+            if (list.AutoWidth) width = Math.Max(width, TextRenderer.MeasureText(item.Text, dropDown.Font).Width + SystemInformation.VerticalScrollBarWidth + 6);
          }
+         dropDown.SelectedIndex = list.IndexOf(cell.Value);
+         int height = Math.Min(list.Items.Count, list.MaxVisibleRowCount) * dropDown.ItemHeight + 4;
+         int top = bounds.Bottom + height <= ClientSize.Height ? bounds.Bottom : bounds.Top - height;
+         dropDown.Bounds = new Rectangle(Mirrored ? bounds.Right - width : bounds.X, top, width, height);
+         dropDown.Visible = true;
+         dropDown.Focus();
       }
 
       /// <summary>

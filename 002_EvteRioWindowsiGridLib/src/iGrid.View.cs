@@ -134,6 +134,16 @@ namespace EvteRio.Windows.iGridLib
          return null;
       }
 
+      /// <summary>Where a cell lies while it is shown, or null.</summary>
+      private CellBox? ShownBox(iGCell cell)
+      {
+         foreach (var box in ShownCells())
+         {
+            if (box.Cell == cell) return box;
+         }
+         return null;
+      }
+
       private iGCol HitColHdr(Point point)
       {
          int x = -hBar.Value;
