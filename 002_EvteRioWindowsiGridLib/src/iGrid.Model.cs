@@ -25,7 +25,7 @@ namespace EvteRio.Windows.iGridLib
 
       private int updates;
       private iGCell curCell;
-      private bool rowMode;
+      private bool rowMode, scrollBarsStale;
 
       public iGrid()
       {
@@ -83,10 +83,11 @@ namespace EvteRio.Windows.iGridLib
          CurCellChanged?.Invoke(this, EventArgs.Empty);
       }
 
+      /// <summary>The scroll bars are brought up to date at the next paint, not at every change.</summary>
       internal void Repaint()
       {
          if (updates > 0) return;
-         UpdateScrollBars();
+         scrollBarsStale = true;
          Invalidate();
       }
 

@@ -160,6 +160,7 @@ namespace EvteRio.Windows.iGridLib
       protected override void OnPaint(PaintEventArgs e)
       {
          base.OnPaint(e);
+         if (scrollBarsStale) UpdateScrollBars();
          var g = e.Graphics;
          var flags = TextFormatFlags.VerticalCenter | TextFormatFlags.EndEllipsis | TextFormatFlags.NoPrefix | (Mirrored ? TextFormatFlags.Right | TextFormatFlags.RightToLeft : 0);
          foreach (var box in ShownCells())
@@ -218,6 +219,7 @@ namespace EvteRio.Windows.iGridLib
       /// <summary>Shows a scroll bar where the rows or the columns do not fit.</summary>
       private void UpdateScrollBars()
       {
+         scrollBarsStale = false;
          int width = 0, height = 0;
          foreach (var col in ShownCols()) width += col.Width;
          foreach (var row in ShownRows()) height += row.Height;
