@@ -75,8 +75,8 @@ namespace EvteRio.Windows.iGridLib
       private bool CommitEdit()
       {
          if (editCell == null) return true;
-         if (dropDown.Visible) CloseEditor();
-         else return Commit(textBox.Text, textBox.Text, null);
+         if (!dropDown.Visible) return Commit(textBox.Text, textBox.Text, null);
+         CloseEditor();
          return true;
       }
 

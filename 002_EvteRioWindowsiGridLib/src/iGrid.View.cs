@@ -257,7 +257,7 @@ namespace EvteRio.Windows.iGridLib
       {
          if (cell == null) return;
          UpdateScrollBars();
-         int y = 0, x = 0;
+         int y = 0, x = 0, colIndex = cell.ColIndex;
          foreach (var row in ShownRows())
          {
             if (row == cell.row) Reveal(vBar, y, row.Height);
@@ -265,7 +265,7 @@ namespace EvteRio.Windows.iGridLib
          }
          foreach (var col in ShownCols())
          {
-            if (col.Index == cell.ColIndex) Reveal(hBar, x, col.Width);
+            if (col.Index == colIndex) Reveal(hBar, x, col.Width);
             x += col.Width;
          }
       }
