@@ -23,32 +23,38 @@ Public Class GridControl
         ' named.
         Dim sGUIDBrac As String = "CLSID\" + aType.GUID.ToString("B")
 
-        ' RegistryKey objects
-        Dim regKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(sGUIDBrac, True)
+        ' RegistryKey objects, each closed when its block ends, also when a step throws
+        Using regKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(sGUIDBrac, True)
 
-        ' OpenSubKey returns Nothing if the CLSID key does not exist yet. This code relies on the
-        ' standard COM interop registration having created that key before this function runs.
-        regKey.CreateSubKey("Control")
+            ' OpenSubKey returns Nothing if the CLSID key does not exist yet. This code relies on the
+            ' standard COM interop registration having created that key before this function runs.
+            regKey.CreateSubKey("Control").Close()
 
-        'Register that this control is an ActiveX control
-        regKey.CreateSubKey("Implemented Categories\" _
-                                    + "{40FC6ED4-2438-11CF-A3D8-080036F12502}")
+            'Register that this control is an ActiveX control
+            regKey.CreateSubKey("Implemented Categories\" _
+                                        + "{40FC6ED4-2438-11CF-A3D8-080036F12502}").Close()
 
-        ' 0x00020000 ( OLEMISC_RECOMPOSEONRESIZE )
-        regKey.CreateSubKey("MiscStatus").SetValue("", "131457")
+            ' 0x00020000 ( OLEMISC_RECOMPOSEONRESIZE )
+            Using miscKey As RegistryKey = regKey.CreateSubKey("MiscStatus")
+                miscKey.SetValue("", "131457")
+            End Using
 
-        ' Retrieve the ActiveX Type Library Guid.
-        Dim guidTypeLib As Guid = Marshal.GetTypeLibGuidForAssembly(aType.Assembly)
+            ' Retrieve the ActiveX Type Library Guid.
+            Dim guidTypeLib As Guid = Marshal.GetTypeLibGuidForAssembly(aType.Assembly)
 
-        'Place the correct ActiveX Control Library Guid into the Registry
-        regKey.CreateSubKey("TypeLib").SetValue("", guidTypeLib.ToString("B"))
+            'Place the correct ActiveX Control Library Guid into the Registry
+            Using typeLibKey As RegistryKey = regKey.CreateSubKey("TypeLib")
+                typeLibKey.SetValue("", guidTypeLib.ToString("B"))
+            End Using
 
-        ' Retrieve the Version from this class.
-        Dim oVersion As Version = aType.Assembly.GetName().Version
-        Dim sVersion As String = oVersion.Major.ToString() & "." & oVersion.Minor.ToString()
+            ' Retrieve the Version from this class.
+            Dim oVersion As Version = aType.Assembly.GetName().Version
+            Dim sVersion As String = oVersion.Major.ToString() & "." & oVersion.Minor.ToString()
 
-        regKey.CreateSubKey("Version").SetValue("", sVersion)
-        regKey.Close()
+            Using versionKey As RegistryKey = regKey.CreateSubKey("Version")
+                versionKey.SetValue("", sVersion)
+            End Using
+        End Using
     End Sub
 
     ''' <summary>
