@@ -7,21 +7,21 @@ namespace EvteRio.Windows.iGridLib
    public partial class iGrid
    {
       // The fields behind the event accessors in iGrid.cs.
-      private iGScrollBarCustomButtonMouseMoveEventHandler au, bc;
-      private iGScrollBarCustomButtonClickEventHandler av, bd;
-      private iGScrollBarCustomButtonDrawEventHandler aw, ax;
-      private iGScrollBarCustomButtonMouseDownUpEventHandler ay, az;
-      private iGScrollBarCustomButtonMouseEnterLeaveEventHandler ba, bb;
-      private iGCellDynamicContentsEventHandler be;
-      private iGCustomDrawCellGetWidthEventHandler bf;
-      private iGCustomDrawCellGetHeightEventHandler bg;
-      private iGRequestCellToolTipTextEventHandler bh;
-      private iGRequestColHdrToolTipTextEventHandler bi;
-      private iGRequestElemControlToolTipTextEventHandler bj, bk;
-      private iGCustomDrawColHdrEventHandler bl, bm;
-      private iGCustomDrawColHdrGetWidthEventHandler bn;
-      private iGCustomDrawColHdrGetHeightEventHandler bo;
-      private iGCustomGroupValueEventHandler bp;
+      private iGScrollBarCustomButtonMouseMoveEventHandler vScrollBarCustomButtonMouseMove, hScrollBarCustomButtonMouseMove;
+      private iGScrollBarCustomButtonClickEventHandler vScrollBarCustomButtonClick, hScrollBarCustomButtonClick;
+      private iGScrollBarCustomButtonDrawEventHandler hScrollBarCustomButtonDrawForeground, hScrollBarCustomButtonDrawBackground;
+      private iGScrollBarCustomButtonMouseDownUpEventHandler hScrollBarCustomButtonMouseDown, hScrollBarCustomButtonMouseUp;
+      private iGScrollBarCustomButtonMouseEnterLeaveEventHandler hScrollBarCustomButtonMouseEnter, hScrollBarCustomButtonMouseLeave;
+      private iGCellDynamicContentsEventHandler cellDynamicContents;
+      private iGCustomDrawCellGetWidthEventHandler customDrawCellGetWidth;
+      private iGCustomDrawCellGetHeightEventHandler customDrawCellGetHeight;
+      private iGRequestCellToolTipTextEventHandler requestCellToolTipText;
+      private iGRequestColHdrToolTipTextEventHandler requestColHdrToolTipText;
+      private iGRequestElemControlToolTipTextEventHandler requestCellElemControlToolTipText, requestColHdrElemControlToolTipText;
+      private iGCustomDrawColHdrEventHandler customDrawColHdrForeground, customDrawColHdrBackground;
+      private iGCustomDrawColHdrGetWidthEventHandler customDrawColHdrGetWidth;
+      private iGCustomDrawColHdrGetHeightEventHandler customDrawColHdrGetHeight;
+      private iGCustomGroupValueEventHandler customGroupValue;
 
       private int updates;
       private iGCell curCell;
@@ -100,9 +100,9 @@ namespace EvteRio.Windows.iGridLib
 
       internal string GetDynamicText(iGCell cell, string text)
       {
-         if (be == null) return text;
+         if (cellDynamicContents == null) return text;
          var e = new iGCellDynamicContentsEventArgs { RowIndex = cell.RowIndex, ColIndex = cell.ColIndex, Text = text };
-         be(this, e);
+         cellDynamicContents(this, e);
          return e.Text;
       }
    }

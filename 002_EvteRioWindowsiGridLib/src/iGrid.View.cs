@@ -319,19 +319,19 @@ namespace EvteRio.Windows.iGridLib
          if (col != null)
          {
             var args = new iGRequestColHdrToolTipTextEventArgs { ColIndex = col.Index, Text = "" };
-            bi?.Invoke(this, args);
+            requestColHdrToolTipText?.Invoke(this, args);
             text = args.Text;
          }
          else if (onCombo)
          {
             var args = new iGRequestElemControlToolTipTextEventArgs { RowIndex = cell.RowIndex, ColIndex = cell.ColIndex, Text = "" };
-            bj?.Invoke(this, args);
+            requestCellElemControlToolTipText?.Invoke(this, args);
             text = args.Text;
          }
          else if (cell != null)
          {
             var args = new iGRequestCellToolTipTextEventArgs { RowIndex = cell.RowIndex, ColIndex = cell.ColIndex, Text = "" };
-            bh?.Invoke(this, args);
+            requestCellToolTipText?.Invoke(this, args);
             text = args.Text;
          }
          if (string.IsNullOrEmpty(text)) toolTip.Hide(this);

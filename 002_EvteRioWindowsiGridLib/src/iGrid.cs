@@ -16,10 +16,10 @@ namespace EvteRio.Windows.iGridLib
          // The accessors store handlers in a private delegate field instead of a
          // compiler-generated one. Adding a null handler leaves the field unchanged, and the same
          // handler added twice is called twice.
-         add { au += value; }
+         add { vScrollBarCustomButtonMouseMove += value; }
          // Removing a handler that was never added does nothing. Removing the last handler sets
          // the field back to null, so code that raises the event has to check for null.
-         remove { au -= value; }
+         remove { vScrollBarCustomButtonMouseMove -= value; }
       }
 
       /// <summary>
@@ -30,8 +30,8 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when a custom button of the vertical scroll bar is clicked.")]
       public event iGScrollBarCustomButtonClickEventHandler VScrollBarCustomButtonClick
       {
-         add { av += value; }
-         remove { av -= value; }
+         add { vScrollBarCustomButtonClick += value; }
+         remove { vScrollBarCustomButtonClick -= value; }
       }
 
       /// <summary>
@@ -42,16 +42,16 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the foreground of a custom button of the horizontal scroll bar is redrawn.")]
       public event iGScrollBarCustomButtonDrawEventHandler HScrollBarCustomButtonDrawForeground
       {
-         add { aw += value; }
-         remove { aw -= value; }
+         add { hScrollBarCustomButtonDrawForeground += value; }
+         remove { hScrollBarCustomButtonDrawForeground -= value; }
       }
 
       [Category("Scroll Bars")]
       [Description("Occurs when the background of a custom button of the horizontal scroll bar is redrawn.")]
       public event iGScrollBarCustomButtonDrawEventHandler HScrollBarCustomButtonDrawBackground
       {
-         add { ax += value; }
-         remove { ax -= value; }
+         add { hScrollBarCustomButtonDrawBackground += value; }
+         remove { hScrollBarCustomButtonDrawBackground -= value; }
       }
 
       /// <summary>
@@ -62,16 +62,16 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the mouse pointer is over a custom button of the horizontal scroll bar and a mouse button is pressed.")]
       public event iGScrollBarCustomButtonMouseDownUpEventHandler HScrollBarCustomButtonMouseDown
       {
-         add { ay += value; }
-         remove { ay -= value; }
+         add { hScrollBarCustomButtonMouseDown += value; }
+         remove { hScrollBarCustomButtonMouseDown -= value; }
       }
 
       [Category("Scroll Bars")]
       [Description("Occurs when the mouse pointer is over a custom button of the horizontal scroll bar and a mouse button is released.")]
       public event iGScrollBarCustomButtonMouseDownUpEventHandler HScrollBarCustomButtonMouseUp
       {
-         add { az += value; }
-         remove { az -= value; }
+         add { hScrollBarCustomButtonMouseUp += value; }
+         remove { hScrollBarCustomButtonMouseUp -= value; }
       }
 
       /// <summary>
@@ -82,32 +82,32 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the mouse pointer enters a custom button of the horizontal scroll bar.")]
       public event iGScrollBarCustomButtonMouseEnterLeaveEventHandler HScrollBarCustomButtonMouseEnter
       {
-         add { ba += value; }
-         remove { ba -= value; }
+         add { hScrollBarCustomButtonMouseEnter += value; }
+         remove { hScrollBarCustomButtonMouseEnter -= value; }
       }
 
       [Category("Scroll Bars")]
       [Description("Occurs when the mouse pointer leaves a custom button of the horizontal scroll bar.")]
       public event iGScrollBarCustomButtonMouseEnterLeaveEventHandler HScrollBarCustomButtonMouseLeave
       {
-         add { bb += value; }
-         remove { bb -= value; }
+         add { hScrollBarCustomButtonMouseLeave += value; }
+         remove { hScrollBarCustomButtonMouseLeave -= value; }
       }
 
       [Category("Scroll Bars")]
       [Description("Occurs when the mouse pointer passes over a custom button of the horizontal scroll bar.")]
       public event iGScrollBarCustomButtonMouseMoveEventHandler HScrollBarCustomButtonMouseMove
       {
-         add { bc += value; }
-         remove { bc -= value; }
+         add { hScrollBarCustomButtonMouseMove += value; }
+         remove { hScrollBarCustomButtonMouseMove -= value; }
       }
 
       [Category("Scroll Bars")]
       [Description("Occurs when a custom button of the horizontal scroll bar is clicked.")]
       public event iGScrollBarCustomButtonClickEventHandler HScrollBarCustomButtonClick
       {
-         add { bd += value; }
-         remove { bd -= value; }
+         add { hScrollBarCustomButtonClick += value; }
+         remove { hScrollBarCustomButtonClick -= value; }
       }
 
       /// <summary>
@@ -117,8 +117,8 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when iGrid needs to get the text and image which are displayed in a cell. Use this event to dynamically specify them.")]
       public event iGCellDynamicContentsEventHandler CellDynamicContents
       {
-         add { be += value; }
-         remove { be -= value; }
+         add { cellDynamicContents += value; }
+         remove { cellDynamicContents -= value; }
       }
 
       /// <summary>
@@ -129,16 +129,16 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the grid requires the width necessary to display all the contents of a custom draw cell entirely (occurs while column width adjusting).")]
       public event iGCustomDrawCellGetWidthEventHandler CustomDrawCellGetWidth
       {
-         add { bf += value; }
-         remove { bf -= value; }
+         add { customDrawCellGetWidth += value; }
+         remove { customDrawCellGetWidth -= value; }
       }
 
       [Category("Cell Appearance")]
       [Description("Occurs when the grid requires the height necessary to display all the contents of a custom draw cell entirely (occurs while row height adjusting).")]
       public event iGCustomDrawCellGetHeightEventHandler CustomDrawCellGetHeight
       {
-         add { bg += value; }
-         remove { bg -= value; }
+         add { customDrawCellGetHeight += value; }
+         remove { customDrawCellGetHeight -= value; }
       }
 
       /// <summary>
@@ -149,16 +149,16 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the mouse pointer enters a cell, and iGrid is determining whether a tool tip should be displayed for this cell.")]
       public event iGRequestCellToolTipTextEventHandler RequestCellToolTipText
       {
-         add { bh += value; }
-         remove { bh -= value; }
+         add { requestCellToolTipText += value; }
+         remove { requestCellToolTipText -= value; }
       }
 
       [Category("ToolTips")]
       [Description("Occurs when the mouse pointer enters a column header, and iGrid is determining whether a tool tip should be displayed for this column header.")]
       public event iGRequestColHdrToolTipTextEventHandler RequestColHdrToolTipText
       {
-         add { bi += value; }
-         remove { bi -= value; }
+         add { requestColHdrToolTipText += value; }
+         remove { requestColHdrToolTipText -= value; }
       }
 
       /// <summary>
@@ -169,8 +169,8 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the mouse pointer enters an elementary control (such as combo btton) in a cell, and iGrid is determining whether a tool tip should be displayed for it.")]
       public event iGRequestElemControlToolTipTextEventHandler RequestCellElemControlToolTipText
       {
-         add { bj += value; }
-         remove { bj -= value; }
+         add { requestCellElemControlToolTipText += value; }
+         remove { requestCellElemControlToolTipText -= value; }
       }
 
       /// <summary>
@@ -181,8 +181,8 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the mouse pointer enters a control (such as combo btton) in a column header, and iGrid is determining whether a tool tip should be displayed for it.")]
       public event iGRequestElemControlToolTipTextEventHandler RequestColHdrElemControlToolTipText
       {
-         add { bk += value; }
-         remove { bk -= value; }
+         add { requestColHdrElemControlToolTipText += value; }
+         remove { requestColHdrElemControlToolTipText -= value; }
       }
 
       /// <summary>
@@ -193,16 +193,16 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the foreground of a custom draw column header is redrawn.")]
       public event iGCustomDrawColHdrEventHandler CustomDrawColHdrForeground
       {
-         add { bl += value; }
-         remove { bl -= value; }
+         add { customDrawColHdrForeground += value; }
+         remove { customDrawColHdrForeground -= value; }
       }
 
       [Category("Column Header Appearance")]
       [Description("Occurs when the background of a custom draw column header is redrawn.")]
       public event iGCustomDrawColHdrEventHandler CustomDrawColHdrBackground
       {
-         add { bm += value; }
-         remove { bm -= value; }
+         add { customDrawColHdrBackground += value; }
+         remove { customDrawColHdrBackground -= value; }
       }
 
       /// <summary>
@@ -213,16 +213,16 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the grid requires the width necessary to display all the contents of a custom draw column header entirely (occurs while column width adjusting and drawing sort info).")]
       public event iGCustomDrawColHdrGetWidthEventHandler CustomDrawColHdrGetWidth
       {
-         add { bn += value; }
-         remove { bn -= value; }
+         add { customDrawColHdrGetWidth += value; }
+         remove { customDrawColHdrGetWidth -= value; }
       }
 
       [Category("Column Header Appearance")]
       [Description("Occurs when the grid requires the height necessary to display all the contents of a custom draw column header entirely(occurs while header row height adjusting).")]
       public event iGCustomDrawColHdrGetHeightEventHandler CustomDrawColHdrGetHeight
       {
-         add { bo += value; }
-         remove { bo -= value; }
+         add { customDrawColHdrGetHeight += value; }
+         remove { customDrawColHdrGetHeight -= value; }
       }
 
       /// <summary>
@@ -232,8 +232,8 @@ namespace EvteRio.Windows.iGridLib
       [Description("Occurs when the grid requires the custom group value of a cell in a column with custom grouping.")]
       public event iGCustomGroupValueEventHandler CustomGroupValue
       {
-         add { bp += value; }
-         remove { bp -= value; }
+         add { customGroupValue += value; }
+         remove { customGroupValue -= value; }
       }
    }
 }
