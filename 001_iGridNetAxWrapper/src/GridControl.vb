@@ -91,7 +91,7 @@ Public Class GridControl
         Application.EnableVisualStyles()
         InitializeComponent()
         ' Set some options
-        iGrid1.LayoutObject.Flags = CType(112, iGLayoutFlags)
+        iGrid1.LayoutObject.Flags = iGLayoutFlags.ColWidths Or iGLayoutFlags.ColOrder Or iGLayoutFlags.ColVisibility
     End Sub
 #End Region
 
@@ -147,18 +147,18 @@ Public Class GridControl
             ' The height is copied from the default current at call time, not from any later
             ' DefaultRowHeight setting.
             .Height = iGrid1.DefaultRow.Height
-            .Type = IIf(bGroupRow, CType(1, iGRowType), CType(0, iGRowType))
+            .Type = IIf(bGroupRow, iGRowType.Group, iGRowType.Normal)
             .Level = btLevel
             'one TreeButton
-            Dim eTBState As iGTreeButtonState = CType(0, iGTreeButtonState)
+            Dim eTBState As iGTreeButtonState = iGTreeButtonState.Absent
             ' Any value other than the three listed keeps the same state as igRowTreeButtonAbsent.
             Select Case eTreeButton
                 Case ERowTreeButton.igRowTreeButtonAbsent
-                    eTBState = CType(0, iGTreeButtonState)
+                    eTBState = iGTreeButtonState.Absent
                 Case ERowTreeButton.igRowTreeButtonHidden
-                    eTBState = CType(1, iGTreeButtonState)
+                    eTBState = iGTreeButtonState.Hidden
                 Case ERowTreeButton.igRowTreeButtonVisible
-                    eTBState = CType(3, iGTreeButtonState)
+                    eTBState = iGTreeButtonState.Visible
             End Select
             .TreeButton = eTBState
         End With
@@ -464,7 +464,7 @@ Public Class GridControl
 
     Public Property CellCheckBox(ByVal lRow As Integer, ByVal lCol As Integer) As Boolean Implements IGridControl.CellCheckBox
         Get
-            Return (iGrid1.Cells(lRow - 1, lCol - 1).Type = CType(2, iGCellType))
+            Return (iGrid1.Cells(lRow - 1, lCol - 1).Type = iGCellType.CheckBox)
         End Get
         Set(ByVal bCheckBox As Boolean)
             ' A new style object replaces whatever style the cell had. Setting a check box
@@ -632,10 +632,10 @@ Public Class GridControl
         With oCellStyle
             If (Not String.IsNullOrEmpty(sComboKey)) Then
                 .DropDownControl = fDictionaryCombos(sComboKey)
-                .TypeFlags = CType(4, iGCellTypeFlags)
+                .TypeFlags = iGCellTypeFlags.DropDownList
             Else
                 .DropDownControl = Nothing
-                .TypeFlags = CType(1, iGCellTypeFlags)
+                .TypeFlags = iGCellTypeFlags.Plain
             End If
         End With
     End Sub
@@ -646,14 +646,14 @@ Public Class GridControl
     Private Sub SetCellStyleCheckBox(ByVal oCellStyle As iGCellStyle, ByRef oCellValue As Object, ByVal bCheckBox As Boolean)
         If (bCheckBox) Then
             With oCellStyle
-                .Type = CType(2, iGCellType)
-                .ImageAlign = CType(32, iGContentAlignment)
+                .Type = iGCellType.CheckBox
+                .ImageAlign = iGContentAlignment.MiddleCenter
             End With
             oCellValue = False
         Else
             With oCellStyle
-                .Type = CType(1, iGCellType)
-                .ImageAlign = CType(0, iGContentAlignment)
+                .Type = iGCellType.Text
+                .ImageAlign = iGContentAlignment.NotSet
             End With
         End If
     End Sub
