@@ -589,28 +589,22 @@ Public Class GridControl
             Case iGEditResult.Proceed
                 oEditResults = EEditResults.igEditResProceed
         End Select
-        Dim sNewText As String = e.NewText
         ' For a drop-down selection the host receives the chosen item's text rather than
         ' e.NewText.
         If (IsNothing(e.NewDropDownControlItem)) Then
-            RaiseEvent BeforeCommitEdit(e.RowIndex + 1, e.ColIndex + 1, oEditResults, sNewText, e.NewValue)
+            RaiseEvent BeforeCommitEdit(e.RowIndex + 1, e.ColIndex + 1, oEditResults, e.NewText, e.NewValue)
         Else
-            Dim oItem As iGDropDownListItem = e.NewDropDownControlItem
-            sNewText = oItem.Text
-            RaiseEvent BeforeCommitEdit(e.RowIndex + 1, e.ColIndex + 1, oEditResults, oItem.Text, e.NewValue)
+            RaiseEvent BeforeCommitEdit(e.RowIndex + 1, e.ColIndex + 1, oEditResults, e.NewDropDownControlItem.Text, e.NewValue)
         End If
         ' Whatever oEditResults holds after the host's handlers run is written back to e.Result.
         ' This is how the host's decision reaches the grid.
         Select Case oEditResults
             Case EEditResults.igEditResCancel
                 e.Result = iGEditResult.Cancel
-                Exit Select
             Case EEditResults.igEditResCommit
                 e.Result = iGEditResult.Commit
-                Exit Select
             Case EEditResults.igEditResProceed
                 e.Result = iGEditResult.Proceed
-                Exit Select
         End Select
 
     End Sub
