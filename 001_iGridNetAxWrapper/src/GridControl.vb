@@ -78,7 +78,7 @@ Public Class GridControl
     'See GridControl.Designer.vb
 #End Region
 
-#Region " World Definitions "
+#Region " Interface Definitions "
 
     'See IGridControl.vb
 
