@@ -6,5 +6,5 @@ cd "$(dirname "$0")"
 dotnet build iGrid.slnx -nologo -v q
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 xvfb-run -a mono "$runner" \
-  002_EvteRioWindowsiGridLib/tests/bin/Debug/net48/EvteRio.Windows.iGridLib.Tests.dll \
-  001_iGridNetAxWrapper/tests/bin/Debug/net48/iGridNetAxWrapper.Tests.dll -parallel none
+  EvteRio.Windows.iGridLib/tests/bin/Debug/net48/EvteRio.Windows.iGridLib.Tests.dll \
+  iGridNetAxWrapper/tests/bin/Debug/net48/iGridNetAxWrapper.Tests.dll -parallel none
